@@ -16,6 +16,7 @@ Public Class FormStart
     Dim TextBadgeBak As String = ""
     Dim Login As String = ""
     Dim Password As String = ""
+    Dim Server As String = ""
     Dim DateNow As Date = Now
     Dim DataLetura As Date = Now
 
@@ -27,6 +28,7 @@ Public Class FormStart
         End If
         Login = rkAncor.GetValue("Nome Utente", "")
         Password = rkAncor.GetValue("Password", "")
+        Server = rkAncor.GetValue("Server", "https://www.lannotra.it/vps.php")
         'user e psw di sviluppo
         If Application.StartupPath.ToUpper.Contains("\BIN") Then
             Login = "AdminRFID"
@@ -73,7 +75,7 @@ Public Class FormStart
         Try
             System.Net.ServicePointManager.SecurityProtocol = 3072
 
-            Dim request As WebRequest = WebRequest.Create("https://www.lannotra.it/vps.php?ReaderToCloud" & Testo.Replace(" ", "%20").Trim)
+            Dim request As WebRequest = WebRequest.Create(Server & "?ReaderToCloud" & Testo.Replace(" ", "%20").Trim)
             ' richiesta GET attraverso internet
             Dim response As WebResponse = request.GetResponse()
             ' restituisce (riceve) la risposta con lo stato della richesta e le informazioni nell'header
@@ -94,8 +96,8 @@ Public Class FormStart
     Private Sub TimerLoop_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerLoop.Tick
         On Error Resume Next
         If port = 0 Then Exit Sub
-        'se ho letto meno di 10 seconfi fa azzero il valore precedente
-        If DateDiff(DateInterval.Second, DataLetura, Now) < 10 Then TextBadgeBak = ""
+        'se ho letto 10 secondi fa o più azzero il valore precedente
+        If DateDiff(DateInterval.Second, DataLetura, Now) >= 10 Then TextBadgeBak = ""
         TextBadge = "NULL"
         ii = rf_light(0, 2)
         ii = rf_init_com(port, 9600)
@@ -110,8 +112,6 @@ Public Class FormStart
         Next i
         TextBadge = UCase(Trim(s1))
 
-        Dim Testo = "^" & Login & "^" & Password & "^" & TextBadge & "^"
-        Dim Risposta = ConnectTo(Testo)
         ii = rf_light(0, 1)
 lb10:
         ii = rf_light(0, 0) 'reset led
@@ -119,6 +119,8 @@ lb10:
         If TextBadge = "NULL" Or TextBadgeBak = TextBadge Then Exit Sub
         TextBadgeBak = TextBadge
         DataLetura = Now
+        Dim Testo = "^" & Login & "^" & Password & "^" & TextBadge & "^"
+        Dim Risposta = ConnectTo(Testo)
         Me.Show()
         ii = rf_beep(0, 10)
         Label1.Text = TextBadge
