@@ -149,6 +149,8 @@ lb10:
         End If
         rkAncor.SetValue("Nome Utente", TextLogin.Text.Trim)
         rkAncor.SetValue("Password", TextPsw.Text.Trim)
+        Login = TextLogin.Text.Trim
+        Password = TextPsw.Text.Trim
         rkAncor.Close()
         rkAncor = Nothing
     End Sub

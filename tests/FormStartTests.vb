@@ -102,20 +102,21 @@ Public Class FormStartTests
     End Sub
 
     <Fact>
-    Public Sub SalvaSavesLoginForNextStart()
-        Save("Mario", "segreto")
+    Public Sub SalvaSavesLoginForNextStartAndSendsWithIt()
+        StartCloud("sbagliata")
         Dim form = Start()
         form.Mostra.PerformClick()
-        form.TextLogin.Text = " Luigi "
-        form.TextPsw.Text = "nuova"
+        form.TextLogin.Text = " Mario "
+        form.TextPsw.Text = "segreto"
         form.ButtonSalva.PerformClick()
         Using key = Registry.CurrentUser.OpenSubKey(FormStartTests.Key)
-            Assert.Equal("Luigi", key.GetValue("Nome Utente"))
-            Assert.Equal("nuova", key.GetValue("Password"))
+            Assert.Equal("Mario", key.GetValue("Nome Utente"))
+            Assert.Equal("segreto", key.GetValue("Password"))
         End Using
+        Assert.Contains("LimeGreen A1B2C3D4", ReadCard(form, "a1b2c3d4", 2))
         Dim nextStart = Start()
-        Assert.Equal("Luigi", nextStart.TextLogin.Text)
-        Assert.Equal("nuova", nextStart.TextPsw.Text)
+        Assert.Equal("Mario", nextStart.TextLogin.Text)
+        Assert.Equal("segreto", nextStart.TextPsw.Text)
     End Sub
 
     <Fact>
