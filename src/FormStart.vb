@@ -132,10 +132,12 @@ lb10:
             Me.BackColor = Color.Red
         End If
         DateNow = Now.AddSeconds(1)
+        TimerLoop.Enabled = False
         Do
             Application.DoEvents()
             Thread.Sleep(100)
         Loop Until Now >= DateNow
+        TimerLoop.Enabled = True
         Me.Hide()
         Me.BackColor = Color.Orange
         Label1.Text = ""
