@@ -30,10 +30,12 @@ Public Class FormStart
         Password = rkAncor.GetValue("Password", "")
         Server = rkAncor.GetValue("Server", "https://www.lannotra.it/vps.php")
         'user e psw di sviluppo
+#If DEBUG Then
         If Application.StartupPath.ToUpper.Contains("\BIN") Then
             Login = "AdminRFID"
             Password = "PASSWORD_PLACEHOLDER"
         End If
+#End If
         rkAncor.SetValue("Nome Utente", Login)
         rkAncor.SetValue("Password", Password)
         rkAncor.Close()
