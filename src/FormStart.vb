@@ -75,7 +75,7 @@ Public Class FormStart
 
     Function ConnectTo(ByRef Testo As String) As String
         Try
-            System.Net.ServicePointManager.SecurityProtocol = 3072
+            System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
             Dim request As WebRequest = WebRequest.Create(Server & "?ReaderToCloud" & Testo.Replace(" ", "%20").Trim)
             ' richiesta GET attraverso internet
